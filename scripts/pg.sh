@@ -8,6 +8,8 @@ port=${MT2203_PGPORT:-54329}
 bin=$(ls -d /usr/lib/postgresql/*/bin | sort -V | tail -1)
 data=$top/.pgdata
 as_pg() { if [ "$(id -u)" = 0 ]; then su postgres -s /bin/sh -c "$1"; else sh -c "$1"; fi; }
+# Where user postgres cannot reach the checkout, the cluster lives under /tmp instead.
+as_pg "test -x '$top'" 2>/dev/null || data=/tmp/mt2203-pgdata-$port
 if [ ! -f "$data/PG_VERSION" ]; then
   mkdir -p "$data"
   [ "$(id -u)" = 0 ] && chown postgres "$data"
