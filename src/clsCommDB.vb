@@ -34,6 +34,8 @@ Public Class XmlSystem
     Public Xmlプリンター As String
     Public Xml週開始曜日 As String
     Public XmlTotalPage As String
+    ''' <summary>Back (B) and fore (F) colours of keys F5 to F8 (FrmMT2203_設定), as ColorTranslator.ToHtml text.</summary>
+    Public XmlB表示, XmlF表示, XmlB即印字, XmlF即印字, XmlBＰＤＦ, XmlFＰＤＦ, XmlBＣＳＶ, XmlFＣＳＶ As String
 End Class
 
 ''' <summary>
@@ -63,20 +65,39 @@ Public Class clsCommDB
     Public mstrCSV_Write_File_Name As String = ""
     Public mintCSV_Write_Status As Integer
 
-    ''' <summary>Reads the settings file; False when it is missing or cannot be read.</summary>
+    ''' <summary>
+    ''' Reads the settings file, and the key colours into the globals (a missing one keeps its
+    ''' default); False when the file is missing or cannot be read.
+    ''' </summary>
     Public Function pfc共通開始(ByVal objPara As Object) As Boolean
         Try
             Using objsr As New StreamReader(mstrPATH & C_初期設定_File, Shift_JIS)
                 Xml初期設定 = CType(serializer.Deserialize(objsr), XmlSystem)
             End Using
+            With Xml初期設定
+                gcolB表示 = fnc色(.XmlB表示, gcolB表示) : gcolF表示 = fnc色(.XmlF表示, gcolF表示)
+                gcolB即印字 = fnc色(.XmlB即印字, gcolB即印字) : gcolF即印字 = fnc色(.XmlF即印字, gcolF即印字)
+                gcolBＰＤＦ = fnc色(.XmlBＰＤＦ, gcolBＰＤＦ) : gcolFＰＤＦ = fnc色(.XmlFＰＤＦ, gcolFＰＤＦ)
+                gcolBＣＳＶ = fnc色(.XmlBＣＳＶ, gcolBＣＳＶ) : gcolFＣＳＶ = fnc色(.XmlFＣＳＶ, gcolFＣＳＶ)
+            End With
             Return True
         Catch ex As Exception
             Return False
         End Try
     End Function
 
-    ''' <summary>Writes the settings back to their file.</summary>
+    Private Function fnc色(ByVal strColor As String, ByVal colDefault As Color) As Color
+        Return If(String.IsNullOrEmpty(strColor), colDefault, ColorTranslator.FromHtml(strColor))
+    End Function
+
+    ''' <summary>Writes the settings back to their file, with the key colours of the globals.</summary>
     Public Sub psb共通終了()
+        With Xml初期設定
+            .XmlB表示 = ColorTranslator.ToHtml(gcolB表示) : .XmlF表示 = ColorTranslator.ToHtml(gcolF表示)
+            .XmlB即印字 = ColorTranslator.ToHtml(gcolB即印字) : .XmlF即印字 = ColorTranslator.ToHtml(gcolF即印字)
+            .XmlBＰＤＦ = ColorTranslator.ToHtml(gcolBＰＤＦ) : .XmlFＰＤＦ = ColorTranslator.ToHtml(gcolFＰＤＦ)
+            .XmlBＣＳＶ = ColorTranslator.ToHtml(gcolBＣＳＶ) : .XmlFＣＳＶ = ColorTranslator.ToHtml(gcolFＣＳＶ)
+        End With
         Using objsw As New StreamWriter(mstrPATH & C_初期設定_File, False, Shift_JIS)
             serializer.Serialize(objsw, Xml初期設定)
         End Using
