@@ -137,14 +137,38 @@ Public Class clsCommDB
         End Using
     End Function
 
-    ''' <summary>The save-file dialog for CSV and PDF output (the CSV issue's work).</summary>
+    ''' <summary>
+    ''' The save-file dialog for CSV and PDF output. Sets the chosen file and its folder, and the
+    ''' status: 0 chosen, 1 the name does not end in mstrCSV_Write_Filter_Chk, 2 cancelled, 9 failed.
+    ''' </summary>
     Public Sub pfcCSV_Write_Main()
-        mintCSV_Write_Status = 9
+        Try
+            ' A folder that does not exist opens the dialog in its default folder.
+            Using dlg As New SaveFileDialog With {.Title = mstrCSV_Write_Title, .InitialDirectory = mstrCSV_Write_Path,
+                                                  .FileName = mstrCSV_Write_Name, .Filter = mstrCSV_Write_Filter}
+                If dlg.ShowDialog() <> DialogResult.OK Then
+                    mintCSV_Write_Status = 2
+                    Return
+                End If
+                mstrCSV_Write_File_Name = dlg.FileName
+                mstrCSV_Write_Path = Path.GetDirectoryName(dlg.FileName)
+                mintCSV_Write_Status = If(dlg.FileName.EndsWith(mstrCSV_Write_Filter_Chk, StringComparison.OrdinalIgnoreCase), 0, 1)
+            End Using
+        Catch ex As Exception
+            mintCSV_Write_Status = 9
+        End Try
     End Sub
 
-    ''' <summary>Writes one line to the chosen file (the CSV issue's work).</summary>
+    ''' <summary>Writes strData and a line end to the chosen file in Shift_JIS; blnAppend False starts it anew.</summary>
     Public Function pfcCSV_Write_Item(ByVal strPGMID As String, ByVal blnAppend As Boolean, ByVal strData As String) As Boolean
-        Return False
+        Try
+            Using objsw As New StreamWriter(mstrCSV_Write_File_Name, blnAppend, Shift_JIS)
+                objsw.Write(strData & vbCrLf)
+            End Using
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
 
 End Class
