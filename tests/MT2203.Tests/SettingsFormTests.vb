@@ -29,6 +29,12 @@ Public Class SettingsFormTests
         Return colKey
     End Function
 
+    ''' <summary>Default 表示 colour and settings without its field (the file beside the tests outlives a run).</summary>
+    Private Shared Sub Fresh()
+        gcolB表示 = Color.LightSkyBlue
+        WriteSettings(Sub(x) x.XmlB表示 = Nothing)
+    End Sub
+
     Private Shared Function Buttons(ByVal c As Control) As IEnumerable(Of Button)
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) If(TypeOf x Is Button, {CType(x, Button)}, Buttons(x)))
     End Function
@@ -37,7 +43,7 @@ Public Class SettingsFormTests
     Public Sub Settings_ColourConfirmed_ReachesKeyRow_SettingsFileAndNextStart()
         OnUi(Sub()
                  Try
-                     WriteSettings()
+                     Fresh()
                      Assert.Equal(mcolPick.ToArgb(), RunSettings(True).ToArgb())
                      Assert.Equal(mcolPick.ToArgb(), gcolB表示.ToArgb())
                      Assert.Equal("#123456", ReadSettings().XmlB表示)
@@ -52,7 +58,7 @@ Public Class SettingsFormTests
                                 End Sub)
                      Assert.Equal(mcolPick.ToArgb(), colKey.ToArgb())
                  Finally
-                     gcolB表示 = Color.LightSkyBlue
+                     Fresh()
                  End Try
              End Sub)
     End Sub
@@ -60,7 +66,7 @@ Public Class SettingsFormTests
     <Fact>
     Public Sub Settings_Cancel_LeavesKeyRowGlobalsAndSettingsAsTheyWere()
         OnUi(Sub()
-                 WriteSettings()
+                 Fresh()
                  Assert.Equal(Color.LightSkyBlue, RunSettings(False))
                  Assert.Equal(Color.LightSkyBlue, gcolB表示)
                  Assert.Equal("LightSkyBlue", ReadSettings().XmlB表示)
