@@ -34,6 +34,8 @@ Public Class XmlSystem
     Public Xmlプリンター As String
     Public Xml週開始曜日 As String
     Public XmlTotalPage As String
+    ''' <summary>Back (B) and fore (F) colours of keys F5 to F8 (FrmMT2203_設定), as ColorTranslator.ToHtml text.</summary>
+    Public XmlB表示, XmlF表示, XmlB即印字, XmlF即印字, XmlBＰＤＦ, XmlFＰＤＦ, XmlBＣＳＶ, XmlFＣＳＶ As String
 End Class
 
 ''' <summary>
@@ -63,20 +65,39 @@ Public Class clsCommDB
     Public mstrCSV_Write_File_Name As String = ""
     Public mintCSV_Write_Status As Integer
 
-    ''' <summary>Reads the settings file; False when it is missing or cannot be read.</summary>
+    ''' <summary>
+    ''' Reads the settings file, and the key colours into the globals (a missing one keeps its
+    ''' default); False when the file is missing or cannot be read.
+    ''' </summary>
     Public Function pfc共通開始(ByVal objPara As Object) As Boolean
         Try
             Using objsr As New StreamReader(mstrPATH & C_初期設定_File, Shift_JIS)
                 Xml初期設定 = CType(serializer.Deserialize(objsr), XmlSystem)
             End Using
+            With Xml初期設定
+                gcolB表示 = fnc色(.XmlB表示, gcolB表示) : gcolF表示 = fnc色(.XmlF表示, gcolF表示)
+                gcolB即印字 = fnc色(.XmlB即印字, gcolB即印字) : gcolF即印字 = fnc色(.XmlF即印字, gcolF即印字)
+                gcolBＰＤＦ = fnc色(.XmlBＰＤＦ, gcolBＰＤＦ) : gcolFＰＤＦ = fnc色(.XmlFＰＤＦ, gcolFＰＤＦ)
+                gcolBＣＳＶ = fnc色(.XmlBＣＳＶ, gcolBＣＳＶ) : gcolFＣＳＶ = fnc色(.XmlFＣＳＶ, gcolFＣＳＶ)
+            End With
             Return True
         Catch ex As Exception
             Return False
         End Try
     End Function
 
-    ''' <summary>Writes the settings back to their file.</summary>
+    Private Function fnc色(ByVal strColor As String, ByVal colDefault As Color) As Color
+        Return If(String.IsNullOrEmpty(strColor), colDefault, ColorTranslator.FromHtml(strColor))
+    End Function
+
+    ''' <summary>Writes the settings back to their file, with the key colours of the globals.</summary>
     Public Sub psb共通終了()
+        With Xml初期設定
+            .XmlB表示 = ColorTranslator.ToHtml(gcolB表示) : .XmlF表示 = ColorTranslator.ToHtml(gcolF表示)
+            .XmlB即印字 = ColorTranslator.ToHtml(gcolB即印字) : .XmlF即印字 = ColorTranslator.ToHtml(gcolF即印字)
+            .XmlBＰＤＦ = ColorTranslator.ToHtml(gcolBＰＤＦ) : .XmlFＰＤＦ = ColorTranslator.ToHtml(gcolFＰＤＦ)
+            .XmlBＣＳＶ = ColorTranslator.ToHtml(gcolBＣＳＶ) : .XmlFＣＳＶ = ColorTranslator.ToHtml(gcolFＣＳＶ)
+        End With
         Using objsw As New StreamWriter(mstrPATH & C_初期設定_File, False, Shift_JIS)
             serializer.Serialize(objsw, Xml初期設定)
         End Using
@@ -116,14 +137,38 @@ Public Class clsCommDB
         End Using
     End Function
 
-    ''' <summary>The save-file dialog for CSV and PDF output (the CSV issue's work).</summary>
+    ''' <summary>
+    ''' The save-file dialog for CSV and PDF output. Sets the chosen file and its folder, and the
+    ''' status: 0 chosen, 1 the name does not end in mstrCSV_Write_Filter_Chk, 2 cancelled, 9 failed.
+    ''' </summary>
     Public Sub pfcCSV_Write_Main()
-        mintCSV_Write_Status = 9
+        Try
+            ' A folder that does not exist opens the dialog in its default folder.
+            Using dlg As New SaveFileDialog With {.Title = mstrCSV_Write_Title, .InitialDirectory = mstrCSV_Write_Path,
+                                                  .FileName = mstrCSV_Write_Name, .Filter = mstrCSV_Write_Filter}
+                If dlg.ShowDialog() <> DialogResult.OK Then
+                    mintCSV_Write_Status = 2
+                    Return
+                End If
+                mstrCSV_Write_File_Name = dlg.FileName
+                mstrCSV_Write_Path = Path.GetDirectoryName(dlg.FileName)
+                mintCSV_Write_Status = If(dlg.FileName.EndsWith(mstrCSV_Write_Filter_Chk, StringComparison.OrdinalIgnoreCase), 0, 1)
+            End Using
+        Catch ex As Exception
+            mintCSV_Write_Status = 9
+        End Try
     End Sub
 
-    ''' <summary>Writes one line to the chosen file (the CSV issue's work).</summary>
+    ''' <summary>Writes strData and a line end to the chosen file in Shift_JIS; blnAppend False starts it anew.</summary>
     Public Function pfcCSV_Write_Item(ByVal strPGMID As String, ByVal blnAppend As Boolean, ByVal strData As String) As Boolean
-        Return False
+        Try
+            Using objsw As New StreamWriter(mstrCSV_Write_File_Name, blnAppend, Shift_JIS)
+                objsw.Write(strData & vbCrLf)
+            End Using
+            Return True
+        Catch ex As Exception
+            Return False
+        End Try
     End Function
 
 End Class
