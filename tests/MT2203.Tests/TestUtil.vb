@@ -96,7 +96,8 @@ Public Module TestUtil
     Public ReadOnly Property AppDir As String = Application.StartupPath
     Public ReadOnly Property SettingsFile As String = AppDir & "/INI/初期設定.xml"
     Public ReadOnly Property DefinitionFile As String = AppDir & "/INI/MT2203_クラス売上推移表.xml"
-    Private ReadOnly mShipped As Byte() = File.ReadAllBytes(SettingsFile)
+    ''' <summary>The shipped settings (src/INI): the copy beside the program changes at every exit.</summary>
+    Private ReadOnly mShipped As Byte() = File.ReadAllBytes(AppDir & "/../../../../../src/INI/初期設定.xml")
 
     ''' <summary>Reads the settings file beside the program.</summary>
     Public Function ReadSettings() As XmlSystem
