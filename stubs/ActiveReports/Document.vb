@@ -1,7 +1,7 @@
 ' Stand-in for the document of the DataDynamics ActiveReports 6 report engine (the pages a run makes,
 ' their drawing, printing and PDF export), which no registry serves: the project's own code, written
 ' from what RptMT2203_Out and mFrmRptPrint call. There is no printer here: the stand-in printer
-' writes each page as a PNG into SPOOL\<printer name> beside the program. The PDF is made with
+' writes each page as a PNG into SPOOL/<printer name> beside the program. The PDF is made with
 ' PDFsharp from the page images, the bookmarks becoming its outlines.
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Imaging
@@ -80,7 +80,7 @@ Namespace DataDynamics.ActiveReports.Document
 
         ''' <summary>
         ''' Prints every page on the printer strPrinter. The stand-in printer writes page n as
-        ''' SPOOL\&lt;printer&gt;\&lt;job time&gt;_nnn.png beside the program ("default" for no name).
+        ''' SPOOL/&lt;printer&gt;/&lt;job time&gt;_nnn.png beside the program ("default" for no name).
         ''' </summary>
         Public Sub Print(strPrinter As String)
             Dim strName = If(String.IsNullOrWhiteSpace(strPrinter), "default", strPrinter.Trim())
