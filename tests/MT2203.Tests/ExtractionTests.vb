@@ -3,13 +3,8 @@ Imports System.Reflection
 ''' <summary>The extraction: date ranges, the class and store masters, gFrm集計明細 and subプリント実行処理.</summary>
 Public Class ExtractionTests
 
-    ''' <summary>Fresh globals on the test database, the connection handed out as Load does.</summary>
     Private Shared Function Connect() As mFrmMT2203
-        NewProgram()
-        gobjCommDB.Xml初期設定.Xmlオラクル = TestConn
-        Assert.True(gobjCommDB.pfcDBOpen())
-        modMT2203.mcnnMate = gobjCommDB.mcnnMate
-        gobjTenpo.mcnnMate = mcnnMate : gobjClass.mcnnMate = mcnnMate : gFrm集計明細.gcnnMate = mcnnMate
+        OpenDb()
         gintIni会社 = 1 : gintIni処理店舗 = 99999
         Return New mFrmMT2203
     End Function

@@ -6,7 +6,7 @@ Public Class ReportTests
 
     ''' <summary>Fresh globals with the screen definition and the two tables as Load makes them.</summary>
     Private Shared Sub subReady(ByVal intRitu As Integer, ByVal intSuii As Integer)
-        NewProgram()
+        OpenDb()
         gstrAPL_PATH = AppDir
         Using frm As New mFrmMT2203
             For Each strSub In {"subXml_画面定義_Read", "subMainDataTable_Set", "subTenpoDataTable_Set"}
@@ -117,14 +117,8 @@ Public Class ReportTests
 
     ''' <summary>Opens mFrmRptPrint as F5, F6 and F7 do; answer gets the form when it waits for the user.</summary>
     Private Shared Sub subPrintForm(ByVal intType As Integer, ByVal answer As Action(Of Form))
-        gobjCommDB.mcnnMate = New NpgsqlConnection(TestConn)
-        gobjCommDB.mcnnMate.Open()
-        Try
-            gintPrintType = intType
-            Answering(answer, Sub() Call New mFrmRptPrint().ShowDialog())
-        Finally
-            gobjCommDB.mcnnMate.Close()
-        End Try
+        gintPrintType = intType
+        Answering(answer, Sub() Call New mFrmRptPrint().ShowDialog())
     End Sub
 
     <Fact>

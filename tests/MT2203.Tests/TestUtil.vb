@@ -119,6 +119,7 @@ Public Module TestUtil
 
     ''' <summary>Gives the program the fresh globals of a new start.</summary>
     Public Sub NewProgram()
+        If gobjCommDB IsNot Nothing Then gobjCommDB.mcnnMate.Close()
         gobjCommDB = New clsCommDB
         gobjTenpo = New clsTenpo : gobjDbnri = New clsMaster : gobjBunri = New clsMaster
         gobjBumon = New clsMaster : gobjTanto = New clsTanto : gobjSiire = New clsMaster
@@ -133,6 +134,15 @@ Public Module TestUtil
         ReDim gudt項目Data(23) : ReDim gudtCommandData(5)
         ReDim gudtチェックボックス項目Data(2) : ReDim gudtラジオボックス項目Data(3)
         ReDim gudt帳票ヘッダー項目Data(4) : ReDim gudtDataHani(12)
+    End Sub
+
+    ''' <summary>Fresh globals on the test database, the connection handed out as Load does.</summary>
+    Public Sub OpenDb()
+        NewProgram()
+        gobjCommDB.Xml初期設定.Xmlオラクル = TestConn
+        Assert.True(gobjCommDB.pfcDBOpen())
+        modMT2203.mcnnMate = gobjCommDB.mcnnMate
+        gobjTenpo.mcnnMate = mcnnMate : gobjClass.mcnnMate = mcnnMate : gFrm集計明細.gcnnMate = mcnnMate
     End Sub
 
     ''' <summary>
