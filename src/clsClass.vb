@@ -17,17 +17,8 @@ Public Class clsClass
         If blnItemTenpo Then lstTenpo = gobjTenpo.Fnc店舗範囲取得(intTenpoFrom, intTenpoTo)
         If blnAllTenpo Then lstTenpo.Add(99999)
 
-        Dim lstClass As New List(Of Integer)
-        Using cmd As New NpgsqlCommand("SELECT class FROM classmf WHERE kaisya = @k AND class BETWEEN @f AND @t ORDER BY class", mcnnMate)
-            cmd.Parameters.AddWithValue("k", mintKaisya)
-            cmd.Parameters.AddWithValue("f", intClassFrom)
-            cmd.Parameters.AddWithValue("t", intClassTo)
-            Using rdr = cmd.ExecuteReader()
-                While rdr.Read()
-                    lstClass.Add(rdr.GetInt32(0))
-                End While
-            End Using
-        End Using
+        Dim lstClass = fncSelect("SELECT class FROM classmf WHERE kaisya = @p0 AND class BETWEEN @p1 AND @p2 ORDER BY class",
+                                 mintKaisya, intClassFrom, intClassTo).Cast(Of Integer)()
 
         For Each intTenpo In lstTenpo
             For Each intClass In lstClass
@@ -46,10 +37,7 @@ Public Class clsClass
     ''' is loaded, so until then the company of the settings is used.
     ''' </summary>
     Public Function Fncクラス名称取得(ByVal intClass As Integer) As String
-        Using cmd As New NpgsqlCommand("SELECT class_nm FROM classmf WHERE kaisya = @k AND class = @c", mcnnMate)
-            cmd.Parameters.AddWithValue("k", If(mintKaisya = 0, gintIni会社, mintKaisya))
-            cmd.Parameters.AddWithValue("c", intClass)
-            Return If(CStr(cmd.ExecuteScalar()), "")
-        End Using
+        Return If(CStr(fncSelect("SELECT class_nm FROM classmf WHERE kaisya = @p0 AND class = @p1",
+                                 If(mintKaisya = 0, gintIni会社, mintKaisya), intClass).FirstOrDefault()), "")
     End Function
 End Class

@@ -4,6 +4,22 @@
 Public Class clsMaster
     Public mcnnMate As NpgsqlConnection
     Public mobjcommDB As clsCommDB
+
+    ''' <summary>Runs strSql on mcnnMate with values as @p0, @p1, ...; the first column of every row.</summary>
+    Protected Function fncSelect(ByVal strSql As String, ByVal ParamArray values() As Object) As List(Of Object)
+        Dim lst As New List(Of Object)
+        Using cmd As New NpgsqlCommand(strSql, mcnnMate)
+            For intI As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("p" & intI, values(intI))
+            Next
+            Using rdr = cmd.ExecuteReader()
+                While rdr.Read()
+                    lst.Add(rdr.GetValue(0))
+                End While
+            End Using
+        End Using
+        Return lst
+    End Function
 End Class
 
 ''' <summary>The system master: the fiscal-year start and closing day of a company.</summary>

@@ -6,12 +6,9 @@ Public Class clsTanto
 
     ''' <summary>Reads the operator's level into mintTANTO_LEVEL; False when the code is not in the master.</summary>
     Public Function fnc担当者_get(ByVal intTanto As Integer) As Boolean
-        Using cmd As New NpgsqlCommand("SELECT tanto_level FROM tanto WHERE tanto = @t", mcnnMate)
-            cmd.Parameters.AddWithValue("t", intTanto)
-            Dim objLevel As Object = cmd.ExecuteScalar()
-            If objLevel Is Nothing Then Return False
-            mintTANTO_LEVEL = CInt(objLevel)
-            Return True
-        End Using
+        Dim lstLevel = fncSelect("SELECT tanto_level FROM tanto WHERE tanto = @p0", intTanto)
+        If lstLevel.Count = 0 Then Return False
+        mintTANTO_LEVEL = CInt(lstLevel(0))
+        Return True
     End Function
 End Class
