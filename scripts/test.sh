@@ -4,7 +4,7 @@
 set -e
 top=$(cd "$(dirname "$0")/.." && pwd)
 need=""
-for p in mono-complete libgdiplus xvfb xauth fonts-ipafont-gothic postgresql poppler-utils; do
+for p in mono-complete libgdiplus xvfb xauth fonts-ipafont-gothic postgresql; do
   dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
