@@ -29,10 +29,10 @@ Public Class SettingsFormTests
         Return colKey
     End Function
 
-    ''' <summary>Default 表示 colour and settings without its field (the file beside the tests outlives a run).</summary>
+    ''' <summary>The default 表示 colour (the globals outlive a run) and the shipped settings, which have no colours.</summary>
     Private Shared Sub Fresh()
         gcolB表示 = Color.LightSkyBlue
-        WriteSettings(Sub(x) x.XmlB表示 = Nothing)
+        WriteSettings()
     End Sub
 
     Private Shared Function Buttons(ByVal c As Control) As IEnumerable(Of Button)
