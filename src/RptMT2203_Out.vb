@@ -1352,8 +1352,8 @@ Public Class RptMT2203_Out
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
 
-                        If .gudt項目Data(No).mintFlag = 10 Or .gudt項目Data(No).mintFlag = 10 Then
-                            ' This second block can also run for the store item. With flag 10 and
+                        If .gudt項目Data(No).mintFlag = 10 Or .gudt項目Data(No).mintFlag = 11 Then
+                            ' This second block can also run for the store item. With flag 10 or 11 and
                             ' a fixed processing store, two store rows are added and intJ rises
                             ' twice.
                             intJ = intJ + 1

@@ -115,6 +115,19 @@ Public Class ReportTests
              End Sub)
     End Sub
 
+    <Fact>
+    Public Sub Conditions_StoreAsFreeSelection_PrintsItsRow()
+        OnUi(Sub()
+                 subReady(4, 3)
+                 gintIni処理店舗 = 99999
+                 gudt項目Data(1).mintFlag = 11
+                 subThreeStores()
+                 Dim rpt = fncRun()
+                 Assert.Equal("店舗コード:", Trim(fncTexts(rpt, "lbl1").First()))
+                 Assert.Equal("自由選択", fncTexts(rpt, "lbl1From").First())
+             End Sub)
+    End Sub
+
     ''' <summary>Opens mFrmRptPrint as F5, F6 and F7 do; answer gets the form when it waits for the user.</summary>
     Private Shared Sub subPrintForm(ByVal intType As Integer, ByVal answer As Action(Of Form))
         gintPrintType = intType
