@@ -1709,6 +1709,7 @@ Public Class mFrmMT2203
                     Dim objFrmSet As New FrmMT2203_設定
                     ' The settings form is modal; the key row is redrawn after it closes.
                     objFrmSet.ShowDialog()
+                    objFrmSet.Dispose()
                     objFrmSet = Nothing
                     .CntFP.cntsubFP_Disp(1)
 
@@ -1726,6 +1727,7 @@ Public Class mFrmMT2203
                             ' Set before the print form opens: 1 for F5, 2 for F6, 3 for F7.
                             gintPrintType = 1
                             objFrm帳票プリント.ShowDialog()     'Fプリントを起動する
+                            objFrm帳票プリント.Dispose()
                             objFrm帳票プリント = Nothing
 
                         End If
@@ -1742,6 +1744,7 @@ Public Class mFrmMT2203
 
                             gintPrintType = 2
                             objFrm帳票プリント.ShowDialog()            'Fプリントを起動する
+                            objFrm帳票プリント.Dispose()
                             objFrm帳票プリント = Nothing
 
                             With gobjCommDB
@@ -1769,6 +1772,7 @@ Public Class mFrmMT2203
 
                                 gintPrintType = 3
                                 objFrm帳票プリント.ShowDialog()            'Fプリントを起動する
+                                objFrm帳票プリント.Dispose()
                                 objFrm帳票プリント = Nothing
                             End If
 
