@@ -2266,7 +2266,7 @@ Public Class mFrmMT2203
 
     ''' <summary>
     ''' Fills gudtDataHani(0) to (12) with yyyyMMdd integers. Index 0 is the period containing the
-    ''' base date; each later index is one day, seven days or one month earlier. For ratio type 2
+    ''' base date; each later index is one day, seven days or one closing month earlier. For ratio type 2
     ''' the same periods one year earlier also go into intDate_ZS and intDate_ZE.
     ''' </summary>
     Private Sub sub日付範囲_Set()
@@ -2305,9 +2305,9 @@ Public Class mFrmMT2203
                 Case 2
                     intWork = CInt(Format(dteI.AddDays(intI * -7), "yyyyMMdd"))
                 Case 3, 4
-                    ' AddMonths clamps to the month end, so a base date on the 31st maps to the
-                    ' last day of shorter months.
-                    intWork = CInt(Format(dteI.AddMonths(intI * -1), "yyyyMMdd"))
+                    ' Each earlier month is the one that closes on the day before the later one
+                    ' starts, so no closing month is skipped or taken twice.
+                    intWork = If(intI = 0, CInt(Format(dteI, "yyyyMMdd")), CInt(Format(CDate(Format(gudtDataHani(intI - 1).intDate_S, "0000/00/00")).AddDays(-1), "yyyyMMdd")))
             End Select
 
             ' Same day one year earlier; AddYears turns a leap day into the 28th. The value is

@@ -57,6 +57,12 @@ Public Class ExtractionTests
                      Dim e = expect(intType - 1)
                      Assert.Equal({e.Item1, e.Item2, e.Item3}, got)
                  Next
+                 ' Closing day 30 from a 31st: each month closes the day before the next one starts.
+                 gint締日 = 30 : gint推移Type = 3
+                 gFrmプリント範囲.txt日付From.Text = "2026/05/31"
+                 Invoke(frm, "sub日付範囲_Set")
+                 Assert.Equal({20260501, 20260530, 20250501, 20250530}, {gudtDataHani(1).intDate_S, gudtDataHani(1).intDate_E, gudtDataHani(1).intDate_ZS, gudtDataHani(1).intDate_ZE})
+                 Assert.Equal({20260331, 20260430}, {gudtDataHani(2).intDate_S, gudtDataHani(2).intDate_E})
              End Sub)
     End Sub
 
