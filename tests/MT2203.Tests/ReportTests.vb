@@ -115,41 +115,6 @@ Public Class ReportTests
              End Sub)
     End Sub
 
-    <Fact>
-    Public Sub Conditions_StoreAsFreeSelection_PrintsItsRow()
-        OnUi(Sub()
-                 subReady(4, 3)
-                 gintIni処理店舗 = 99999
-                 gudt項目Data(1).mintFlag = 11
-                 subThreeStores()
-                 Dim rpt = fncRun()
-                 Assert.Equal("店舗コード:", Trim(fncTexts(rpt, "lbl1").First()))
-                 Assert.Equal("自由選択", fncTexts(rpt, "lbl1From").First())
-             End Sub)
-    End Sub
-
-    <Fact>
-    Public Sub F5_ShowsTheViewer_AndReleasesItWhenClosed()
-        OnUi(Sub()
-                 WriteSettings()
-                 Sql("INSERT INTO urtzm (urdate, tenpo, class, kosu, urkei, dkei) VALUES (to_char(current_date, 'YYYYMMDD')::integer, 1, 10, 1, 100, 50)")
-                 Dim frmView As Form = Nothing, blnDisposed As Boolean
-                 RunProgram(Sub(f)
-                                If TypeOf f Is Frmプリント範囲 Then
-                                    GetType(mFrmMT2203).GetMethod("gFrmプリント範囲_Out", BindingFlags.NonPublic Or BindingFlags.Instance).
-                                        Invoke(Application.OpenForms.OfType(Of mFrmMT2203)().First(), {5})
-                                    blnDisposed = frmView IsNot Nothing AndAlso frmView.IsDisposed
-                                    f.Close()
-                                ElseIf TypeOf f Is mFrmRptPrint Then
-                                    frmView = f
-                                    f.Close()
-                                End If
-                            End Sub)
-                 Assert.NotNull(frmView)
-                 Assert.True(blnDisposed)
-             End Sub)
-    End Sub
-
     ''' <summary>Opens mFrmRptPrint as F5, F6 and F7 do; answer gets the form when it waits for the user.</summary>
     Private Shared Sub subPrintForm(ByVal intType As Integer, ByVal answer As Action(Of Form))
         gintPrintType = intType

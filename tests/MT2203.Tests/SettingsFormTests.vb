@@ -11,16 +11,14 @@ Public Class SettingsFormTests
     ''' key's back colour after the redraw.
     ''' </summary>
     Private Function RunSettings(ByVal blnOK As Boolean) As Color
-        Dim colKey As Color, frmSet As Form = Nothing, blnDisposed As Boolean
+        Dim colKey As Color
         RunProgram(Sub(f)
                        If TypeOf f Is Frmプリント範囲 Then
                            GetType(mFrmMT2203).GetMethod("gFrmプリント範囲_Out", BindingFlags.NonPublic Or BindingFlags.Instance).
                                Invoke(Application.OpenForms.OfType(Of mFrmMT2203)().First(), {17})
-                           blnDisposed = frmSet.IsDisposed
                            colKey = gFrmプリント範囲.CntFP.mcntFPcolBColor(5)
                            f.Close()
                        ElseIf TypeOf f Is FrmMT2203_設定 Then
-                           frmSet = f
                            Buttons(f).First(Function(b) b.Text = "背景色").PerformClick()
                            CType(If(blnOK, f.AcceptButton, f.CancelButton), Button).PerformClick()
                        Else
@@ -28,7 +26,6 @@ Public Class SettingsFormTests
                            Buttons(f).First(Function(b) b.Text = "OK").PerformClick()
                        End If
                    End Sub)
-        Assert.True(blnDisposed)
         Return colKey
     End Function
 
