@@ -55,9 +55,7 @@ Public Class mFrmMT2203
     Const C_F設定 As Integer = 17
 
     ''' <summary>
-    ''' Indexes into gudt項目Data, one per definition line. Several are also used elsewhere as bare
-    ''' numbers, for example C_レジ = 15 as a progress value and message number and C_担当者 = 11 as a
-    ''' header slot, so their values must not change.
+    ''' Indexes into gudt項目Data, one per definition line.
     ''' </summary>
     Const C_店舗 As Integer = 1
     Const C_年月 As Integer = 2
@@ -86,9 +84,7 @@ Public Class mFrmMT2203
     Const C_ヘッダー4 As Integer = 4
 
     ''' <summary>
-    ''' C_基本 = 0 is both the index of the title definition and the current-period index passed to
-    ''' subMain_Update. C_バラ = 1 is the ラジオ2 flag value that lets the command line preselect the
-    ''' period.
+    ''' C_基本 = 0 is both the index of the title definition and the basic Bara type of the extraction.
     ''' </summary>
     Const C_基本 As Integer = 0
     Const C_バラ As Integer = 1
@@ -328,10 +324,9 @@ Public Class mFrmMT2203
             .CntHP.mcntHP_NAME(6) = Format(gintIni端末, "####0")                     'ヘッダーに端末番号をセット
             .CntHP.mcntHP_NAME(7) = "担当者:"                                       'ヘッダーに担当者名称をセット
             .CntHP.mcntHP_NAME(8) = Format(glngIni担当者, "####0")                  'ヘッダーに担当者コードをセット
-            ' A printer name from the definition file replaces header slot 11 (C_担当者 used as a
-            ' number).
+            ' A printer name from the definition file replaces header slot 11.
             If Len(mXml画面定義.Xmlプリンター.Trim) > 0 Then
-                .CntHP.mcntHP_NAME(C_担当者) = mXml画面定義.Xmlプリンター
+                .CntHP.mcntHP_NAME(11) = mXml画面定義.Xmlプリンター
             End If
             .CntHP.mcntHP_Disp()
 
@@ -447,15 +442,15 @@ Public Class mFrmMT2203
     End Sub
 
     ''' <summary>
-    ''' Presets the period radio from the first command-line value, but only when the ラジオ2 flag
-    ''' equals C_バラ. Empty, non-numeric or zero selects option 3; 1 to 6 select that option; any
+    ''' Presets the period radio from the first command-line value, but only when the ラジオ2 group
+    ''' is enabled (flag 1). Empty, non-numeric or zero selects option 3; 1 to 6 select that option; any
     ''' other number, including a negative one, selects option 6.
     ''' </summary>
     Private Sub subCommand_処理()                                                     '２０１８．０２．２０
 
         With gFrmプリント範囲
 
-            If .gudtラジオボックス項目Data(C_ラジオ2).mintFlag = C_バラ Then          'ADD 2018/02/20
+            If .gudtラジオボックス項目Data(C_ラジオ2).mintFlag = 1 Then          'ADD 2018/02/20
                 ' For strings, = Nothing is also true for "", so an empty command line lands here.
                 If gudtCommandData(1).mstrConnand = Nothing Then
                     .gudtラジオボックス項目Data(C_ラジオ2).mblnchkNm3_Chk = True
@@ -603,9 +598,9 @@ Public Class mFrmMT2203
         Dim strDataWk As String = ""
 
         If gint推移Type = 4 Then        '２０１６．１０．２７
-            intMAX = C_担当者
+            intMAX = 11
         Else
-            intMAX = C_クラス
+            intMAX = 12
         End If
         With gudt帳票ヘッダー項目Data(C_ヘッダー2)
             strDataWk = strDataWk & .mstrHeaderNm1 & ","        '店舗
@@ -1044,29 +1039,27 @@ Public Class mFrmMT2203
     End Sub
 
     ''' <summary>
-    ''' The constants in this method and the two below serve only as index numbers (C_ヘッダー1 = 1 up
-    ''' to C_F設定 = 17). Changing any constant's value would shift which comma field lands in which
-    ''' member.
+    ''' Element n of the header line goes into mstrHeaderNm n.
     ''' </summary>
     Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, intI As Integer)
         With gudt帳票ヘッダー項目Data(intI)
-            .mstrHeaderNm1 = strData(C_ヘッダー1)
-            .mstrHeaderNm2 = strData(C_ヘッダー2)
-            .mstrHeaderNm3 = strData(C_ヘッダー3)
-            .mstrHeaderNm4 = strData(C_ヘッダー4)
+            .mstrHeaderNm1 = strData(1)
+            .mstrHeaderNm2 = strData(2)
+            .mstrHeaderNm3 = strData(3)
+            .mstrHeaderNm4 = strData(4)
             .mstrHeaderNm5 = strData(5)
             .mstrHeaderNm6 = strData(6)
             .mstrHeaderNm7 = strData(7)
             .mstrHeaderNm8 = strData(8)
             .mstrHeaderNm9 = strData(9)
-            .mstrHeaderNm10 = strData(C_得意先)
-            .mstrHeaderNm11 = strData(C_担当者)
+            .mstrHeaderNm10 = strData(10)
+            .mstrHeaderNm11 = strData(11)
             .mstrHeaderNm12 = strData(12)
             .mstrHeaderNm13 = strData(13)
-            .mstrHeaderNm14 = strData(C_レポート)
-            .mstrHeaderNm15 = strData(C_レジ)
+            .mstrHeaderNm14 = strData(14)
+            .mstrHeaderNm15 = strData(15)
             .mstrHeaderNm16 = strData(16)
-            .mstrHeaderNm17 = strData(C_F設定)
+            .mstrHeaderNm17 = strData(17)
             .mstrHeaderNm18 = strData(18)
             .mstrHeaderNm19 = strData(19)
             .mstrHeaderNm20 = strData(20)       '帳票ヘッダーNm20
@@ -1085,8 +1078,7 @@ Public Class mFrmMT2203
 
     ''' <summary>
     ''' Layout is element 1 flag, 2 group caption, 3 to 6 position and size, then six blocks of four
-    ''' from element 7: enabled flag, X, Y, label. C_得意先 = 10, C_担当者 = 11, C_レポート = 14, C_レジ = 15
-    ''' and C_F設定 = 17 stand in here only as positions.
+    ''' from element 7: enabled flag, X, Y, label.
     ''' </summary>
     Private Sub subチェックボックス定義変換処理(ByVal strData() As String, intI As Integer)
         With gudtチェックボックス項目Data(intI)
@@ -1099,14 +1091,14 @@ Public Class mFrmMT2203
             .mblnchkNm1Flag = CBool(strData(7))
             .mintchkNm1_X = CInt(strData(8))
             .mintchkNm1_Y = CInt(strData(9))
-            .mstrchkNm1 = strData(C_得意先)
-            .mblnchkNm2Flag = CBool(strData(C_担当者))
+            .mstrchkNm1 = strData(10)
+            .mblnchkNm2Flag = CBool(strData(11))
             .mintchkNm2_X = CInt(strData(12))
             .mintchkNm2_Y = CInt(strData(13))
-            .mstrchkNm2 = strData(C_レポート)
-            .mblnchkNm3Flag = CBool(strData(C_レジ))
+            .mstrchkNm2 = strData(14)
+            .mblnchkNm3Flag = CBool(strData(15))
             .mintchkNm3_X = CInt(strData(16))
-            .mintchkNm3_Y = CInt(strData(C_F設定))
+            .mintchkNm3_Y = CInt(strData(17))
             .mstrchkNm3 = strData(18)
             .mblnchkNm4Flag = CBool(strData(19))
             .mintchkNm4_X = CInt(strData(20))
@@ -1134,14 +1126,14 @@ Public Class mFrmMT2203
             .mblnchkNm1Flag = CBool(strData(7))
             .mintchkNm1_X = CInt(strData(8))
             .mintchkNm1_Y = CInt(strData(9))
-            .mstrchkNm1 = strData(C_得意先)
-            .mblnchkNm2Flag = CBool(strData(C_担当者))
+            .mstrchkNm1 = strData(10)
+            .mblnchkNm2Flag = CBool(strData(11))
             .mintchkNm2_X = CInt(strData(12))
             .mintchkNm2_Y = CInt(strData(13))
-            .mstrchkNm2 = strData(C_レポート)
-            .mblnchkNm3Flag = CBool(strData(C_レジ))
+            .mstrchkNm2 = strData(14)
+            .mblnchkNm3Flag = CBool(strData(15))
             .mintchkNm3_X = CInt(strData(16))
-            .mintchkNm3_Y = CInt(strData(C_F設定))
+            .mintchkNm3_Y = CInt(strData(17))
             .mstrchkNm3 = strData(18)
             .mblnchkNm4Flag = CBool(strData(19))
             .mintchkNm4_X = CInt(strData(20))
@@ -1175,14 +1167,14 @@ Public Class mFrmMT2203
             .mintTabStop = CInt(strData(7))
             .mintHome = CInt(strData(8))
             .mintOrder = CInt(strData(9))
-            .mintNoteFlag = CInt(strData(C_得意先))
-            .mstrNoteContents = strData(C_担当者)
+            .mintNoteFlag = CInt(strData(10))
+            .mstrNoteContents = strData(11)
             .mintToTxtFlag = CInt(strData(12))
             .mlngInitFrom = CLng(strData(13))
-            .mlngInitTo = CLng(strData(C_レポート))
-            .mintNnsMaxByte = CInt(strData(C_レジ))
+            .mlngInitTo = CLng(strData(14))
+            .mintNnsMaxByte = CInt(strData(15))
             .mintCopyFlag = CInt(strData(16))
-            .mstrMemo1 = strData(C_F設定)
+            .mstrMemo1 = strData(17)
             .mstrMemo2 = strData(18)
         End With
     End Sub
@@ -1490,76 +1482,75 @@ Public Class mFrmMT2203
     End Sub
 
     ''' <summary>
-    ''' intType is the period index 0 to 12 from the extraction loop, matched against constants that
-    ''' happen to hold those numbers. C_基本 = 0 feeds the unsuffixed current-period columns, C_店舗 = 1
-    ''' feeds _1, and so on up to C_クラス = 12 feeding _12. An index outside 0 to 12 is silently
-    ''' ignored.
+    ''' intType is the period index 0 to 12 from the extraction loop. 0 feeds the unsuffixed
+    ''' current-period columns, 1 feeds _1, and so on up to 12 feeding _12. An index outside 0 to 12
+    ''' is silently ignored.
     ''' </summary>
     Private Sub subMain_Update(ByVal intMode As Integer, ByVal intType As Integer, ByVal rowFind As DataRow)
 
         If intMode = 1 Then
             Select Case intType
-                Case C_基本
+                Case 0
                     rowFind("KOSU") = CDec(rowFind("KOSU")) + gItemData.decKosu
                     rowFind("URKEI") = CDec(rowFind("URKEI")) + gItemData.decUrkei
                     rowFind("YOSAN") = CDec(rowFind("YOSAN")) + gItemData.decYosan
 
-                Case C_店舗
+                Case 1
                     rowFind("KOSU_1") = CDec(rowFind("KOSU_1")) + gItemData.decKosu
                     rowFind("URKEI_1") = CDec(rowFind("URKEI_1")) + gItemData.decUrkei
                     rowFind("YOSAN_1") = CDec(rowFind("YOSAN_1")) + gItemData.decYosan
 
-                Case C_年月
+                Case 2
                     rowFind("KOSU_2") = CDec(rowFind("KOSU_2")) + gItemData.decKosu
                     rowFind("URKEI_2") = CDec(rowFind("URKEI_2")) + gItemData.decUrkei
                     rowFind("YOSAN_2") = CDec(rowFind("YOSAN_2")) + gItemData.decYosan
 
-                Case C_日付
+                Case 3
                     rowFind("KOSU_3") = CDec(rowFind("KOSU_3")) + gItemData.decKosu
                     rowFind("URKEI_3") = CDec(rowFind("URKEI_3")) + gItemData.decUrkei
                     rowFind("YOSAN_3") = CDec(rowFind("YOSAN_3")) + gItemData.decYosan
 
-                Case C_大分
+                Case 4
                     rowFind("KOSU_4") = CDec(rowFind("KOSU_4")) + gItemData.decKosu
                     rowFind("URKEI_4") = CDec(rowFind("URKEI_4")) + gItemData.decUrkei
                     rowFind("YOSAN_4") = CDec(rowFind("YOSAN_4")) + gItemData.decYosan
 
-                Case C_分類
+                Case 5
                     rowFind("KOSU_5") = CDec(rowFind("KOSU_5")) + gItemData.decKosu
                     rowFind("URKEI_5") = CDec(rowFind("URKEI_5")) + gItemData.decUrkei
                     rowFind("YOSAN_5") = CDec(rowFind("YOSAN_5")) + gItemData.decYosan
 
-                Case C_部門
+                Case 6
                     rowFind("KOSU_6") = CDec(rowFind("KOSU_6")) + gItemData.decKosu
                     rowFind("URKEI_6") = CDec(rowFind("URKEI_6")) + gItemData.decUrkei
                     rowFind("YOSAN_6") = CDec(rowFind("YOSAN_6")) + gItemData.decYosan
 
-                Case C_仕入先
+                Case 7
                     rowFind("KOSU_7") = CDec(rowFind("KOSU_7")) + gItemData.decKosu
                     rowFind("URKEI_7") = CDec(rowFind("URKEI_7")) + gItemData.decUrkei
                     rowFind("YOSAN_7") = CDec(rowFind("YOSAN_7")) + gItemData.decYosan
 
-                Case C_メーカー
+                Case 8
                     rowFind("KOSU_8") = CDec(rowFind("KOSU_8")) + gItemData.decKosu
                     rowFind("URKEI_8") = CDec(rowFind("URKEI_8")) + gItemData.decUrkei
                     rowFind("YOSAN_8") = CDec(rowFind("YOSAN_8")) + gItemData.decYosan
 
-                Case C_商品
+                Case 9
                     rowFind("KOSU_9") = CDec(rowFind("KOSU_9")) + gItemData.decKosu
                     rowFind("URKEI_9") = CDec(rowFind("URKEI_9")) + gItemData.decUrkei
                     rowFind("YOSAN_9") = CDec(rowFind("YOSAN_9")) + gItemData.decYosan
 
-                Case C_得意先
+                Case 10
                     rowFind("KOSU_10") = CDec(rowFind("KOSU_10")) + gItemData.decKosu
                     rowFind("URKEI_10") = CDec(rowFind("URKEI_10")) + gItemData.decUrkei
                     rowFind("YOSAN_10") = CDec(rowFind("YOSAN_10")) + gItemData.decYosan
 
-                Case C_担当者
+                Case 11
                     rowFind("KOSU_11") = CDec(rowFind("KOSU_11")) + gItemData.decKosu
                     rowFind("URKEI_11") = CDec(rowFind("URKEI_11")) + gItemData.decUrkei
                     rowFind("YOSAN_11") = CDec(rowFind("YOSAN_11")) + gItemData.decYosan
 
-                Case C_クラス
+                Case 12
                     rowFind("KOSU_12") = CDec(rowFind("KOSU_12")) + gItemData.decKosu
                     rowFind("URKEI_12") = CDec(rowFind("URKEI_12")) + gItemData.decUrkei
                     rowFind("YOSAN_12") = CDec(rowFind("YOSAN_12")) + gItemData.decYosan
@@ -1569,43 +1560,43 @@ Public Class mFrmMT2203
             ' The prior-year pass adds only to YOSAN; KOSU and URKEI keep their current-year
             ' values.
             Select Case intType
-                Case C_基本
+                Case 0
                     rowFind("YOSAN") = CDec(rowFind("YOSAN")) + gItemData.decYosan
 
-                Case C_店舗
+                Case 1
                     rowFind("YOSAN_1") = CDec(rowFind("YOSAN_1")) + gItemData.decYosan
 
-                Case C_年月
+                Case 2
                     rowFind("YOSAN_2") = CDec(rowFind("YOSAN_2")) + gItemData.decYosan
 
-                Case C_日付
+                Case 3
                     rowFind("YOSAN_3") = CDec(rowFind("YOSAN_3")) + gItemData.decYosan
 
-                Case C_大分
+                Case 4
                     rowFind("YOSAN_4") = CDec(rowFind("YOSAN_4")) + gItemData.decYosan
 
-                Case C_分類
+                Case 5
                     rowFind("YOSAN_5") = CDec(rowFind("YOSAN_5")) + gItemData.decYosan
 
-                Case C_部門
+                Case 6
                     rowFind("YOSAN_6") = CDec(rowFind("YOSAN_6")) + gItemData.decYosan
 
-                Case C_仕入先
+                Case 7
                     rowFind("YOSAN_7") = CDec(rowFind("YOSAN_7")) + gItemData.decYosan
 
-                Case C_メーカー
+                Case 8
                     rowFind("YOSAN_8") = CDec(rowFind("YOSAN_8")) + gItemData.decYosan
 
-                Case C_商品
+                Case 9
                     rowFind("YOSAN_9") = CDec(rowFind("YOSAN_9")) + gItemData.decYosan
 
-                Case C_得意先
+                Case 10
                     rowFind("YOSAN_10") = CDec(rowFind("YOSAN_10")) + gItemData.decYosan
 
-                Case C_担当者
+                Case 11
                     rowFind("YOSAN_11") = CDec(rowFind("YOSAN_11")) + gItemData.decYosan
 
-                Case C_クラス
+                Case 12
                     rowFind("YOSAN_12") = CDec(rowFind("YOSAN_12")) + gItemData.decYosan
 
             End Select
@@ -1631,43 +1622,43 @@ Public Class mFrmMT2203
     Private Sub subTenpo_Update(ByVal intType As Integer, ByVal rowFind As DataRow)
 
         Select Case intType
-            Case C_基本
+            Case 0
                 rowFind("TOTAL") = CDec(rowFind("TOTAL")) + gItemData.decUrkei
 
-            Case C_店舗
+            Case 1
                 rowFind("TOTAL_1") = CDec(rowFind("TOTAL_1")) + gItemData.decUrkei
 
-            Case C_年月
+            Case 2
                 rowFind("TOTAL_2") = CDec(rowFind("TOTAL_2")) + gItemData.decUrkei
 
-            Case C_日付
+            Case 3
                 rowFind("TOTAL_3") = CDec(rowFind("TOTAL_3")) + gItemData.decUrkei
 
-            Case C_大分
+            Case 4
                 rowFind("TOTAL_4") = CDec(rowFind("TOTAL_4")) + gItemData.decUrkei
 
-            Case C_分類
+            Case 5
                 rowFind("TOTAL_5") = CDec(rowFind("TOTAL_5")) + gItemData.decUrkei
 
-            Case C_部門
+            Case 6
                 rowFind("TOTAL_6") = CDec(rowFind("TOTAL_6")) + gItemData.decUrkei
 
-            Case C_仕入先
+            Case 7
                 rowFind("TOTAL_7") = CDec(rowFind("TOTAL_7")) + gItemData.decUrkei
 
-            Case C_メーカー
+            Case 8
                 rowFind("TOTAL_8") = CDec(rowFind("TOTAL_8")) + gItemData.decUrkei
 
-            Case C_商品
+            Case 9
                 rowFind("TOTAL_9") = CDec(rowFind("TOTAL_9")) + gItemData.decUrkei
 
-            Case C_得意先
+            Case 10
                 rowFind("TOTAL_10") = CDec(rowFind("TOTAL_10")) + gItemData.decUrkei
 
-            Case C_担当者
+            Case 11
                 rowFind("TOTAL_11") = CDec(rowFind("TOTAL_11")) + gItemData.decUrkei
 
-            Case C_クラス
+            Case 12
                 rowFind("TOTAL_12") = CDec(rowFind("TOTAL_12")) + gItemData.decUrkei
 
         End Select
@@ -1697,10 +1688,10 @@ Public Class mFrmMT2203
 
             ' 1 when the first option is checked, 2 for the second, 0 when neither is.
             If gFrmプリント範囲.rbn1_1.Checked = True Then
-                gintRbnFlag1 = C_チェック1
+                gintRbnFlag1 = 1
 
             ElseIf gFrmプリント範囲.rbn1_2.Checked = True Then
-                gintRbnFlag1 = C_チェック2
+                gintRbnFlag1 = 2
             End If
 
             Select Case e
@@ -1808,7 +1799,7 @@ Public Class mFrmMT2203
     ''' <summary>
     ''' Validates the dialog and sets gint推移Type and gintRituType, which the date ranges, extraction
     ''' and output all read. If no option in a group is checked, the previous type stays. Both
-    ''' failures show message 17 (C_F設定 used as a number).
+    ''' failures show message 17.
     ''' </summary>
     Private Function fnc実行条件チェック() As Boolean                                     '実行条件仕訳                    '２０１７．０６．０７
 
@@ -1819,7 +1810,7 @@ Public Class mFrmMT2203
             '印刷データ検索
             If .mblnERR_On Then
                 With gobjCommDB
-                    If .FncGET_MSG(C_F設定, C_F設定) = True Then gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1                                                                      'メッセージ編集
+                    If .FncGET_MSG(17, 17) = True Then gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1                                                                      'メッセージ編集
                 End With
                 .CntFP.cntsubFP_Disp(5)
                 fnc実行条件チェック = False
@@ -1831,7 +1822,7 @@ Public Class mFrmMT2203
                 ' At least one of the two boxes must be checked, otherwise the extraction would
                 ' fill no rows.
                 With gobjCommDB
-                    If .FncGET_MSG(C_F設定, C_F設定) = True Then gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1                                                                      'メッセージ編集
+                    If .FncGET_MSG(17, 17) = True Then gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1                                                                      'メッセージ編集
                 End With
                 .CntFP.cntsubFP_Disp(5)
                 fnc実行条件チェック = False
@@ -1867,7 +1858,7 @@ Public Class mFrmMT2203
     ''' <summary>
     ''' Fills the extraction parameters of gFrm集計明細 from the dialog. A From of 0 with a To at or
     ''' above the field's maximum means no filter for that field. Parameter indexes used: 1 date, 3
-    ''' store, 4 to 8 by constant, 9 class, 10, 11, 12, 15, 19 and 20.
+    ''' store, 4 to 8, 9 class, 10, 11, 12, 15, 19 and 20.
     ''' </summary>
     Private Sub sub集計明細_共通項目作成()
 
@@ -1876,7 +1867,7 @@ Public Class mFrmMT2203
             .subPara_new()                          '共通項目の設定
 
             .gintDataTableNo = 1                    '集計データテーブルナンバーを１に設定
-            .gintBaraType = 0                       'Baraタイプを基本に設定
+            .gintBaraType = C_基本                       'Baraタイプを基本に設定
             .gblnFrmDisp = True                     'ミニダイアログの表示（False:非表示 True:表示）
             .gintTanaDate = 0
             ' Stays minimized while ShowDialog performs each extraction.
@@ -1914,9 +1905,9 @@ Public Class mFrmMT2203
                 If CLng(gFrmプリント範囲.txt大分類From.Text) = 0 And CLng(gFrmプリント範囲.txt大分類To.Text) >= 9999 Then
                     '設定なし（全大分類）
                 Else
-                    .gPara基本(C_大分).blnWhereFlag = True          '設定あり
-                    .gPara基本(C_大分).lngFrom = CLng(gFrmプリント範囲.txt大分類From.Text)
-                    .gPara基本(C_大分).lngTo = CLng(gFrmプリント範囲.txt大分類To.Text)
+                    .gPara基本(4).blnWhereFlag = True          '設定あり
+                    .gPara基本(4).lngFrom = CLng(gFrmプリント範囲.txt大分類From.Text)
+                    .gPara基本(4).lngTo = CLng(gFrmプリント範囲.txt大分類To.Text)
                 End If
             End If
 
@@ -1925,9 +1916,9 @@ Public Class mFrmMT2203
                 If CLng(gFrmプリント範囲.txt分類From.Text) = 0 And CLng(gFrmプリント範囲.txt分類To.Text) >= 9999 Then
                     '設定なし（全分類）
                 Else
-                    .gPara基本(C_分類).blnWhereFlag = True          '設定あり
-                    .gPara基本(C_分類).lngFrom = CLng(gFrmプリント範囲.txt分類From.Text)
-                    .gPara基本(C_分類).lngTo = CLng(gFrmプリント範囲.txt分類To.Text)
+                    .gPara基本(5).blnWhereFlag = True          '設定あり
+                    .gPara基本(5).lngFrom = CLng(gFrmプリント範囲.txt分類From.Text)
+                    .gPara基本(5).lngTo = CLng(gFrmプリント範囲.txt分類To.Text)
                 End If
             End If
 
@@ -1936,9 +1927,9 @@ Public Class mFrmMT2203
                 If CLng(gFrmプリント範囲.txt部門From.Text) = 0 And CLng(gFrmプリント範囲.txt部門To.Text) >= 9999 Then
                     '設定なし（全部門）
                 Else
-                    .gPara基本(C_部門).blnWhereFlag = True       '設定あり
-                    .gPara基本(C_部門).lngFrom = CLng(gFrmプリント範囲.txt部門From.Text)
-                    .gPara基本(C_部門).lngTo = CLng(gFrmプリント範囲.txt部門To.Text)
+                    .gPara基本(6).blnWhereFlag = True       '設定あり
+                    .gPara基本(6).lngFrom = CLng(gFrmプリント範囲.txt部門From.Text)
+                    .gPara基本(6).lngTo = CLng(gFrmプリント範囲.txt部門To.Text)
                 End If
             End If
 
@@ -1947,9 +1938,9 @@ Public Class mFrmMT2203
                 If CLng(gFrmプリント範囲.txt仕入先From.Text) = 0 And CLng(gFrmプリント範囲.txt仕入先To.Text) >= 999999 Then
                     '設定なし（全仕入先）
                 Else
-                    .gPara基本(C_仕入先).blnWhereFlag = True        '設定あり
-                    .gPara基本(C_仕入先).lngFrom = CLng(gFrmプリント範囲.txt仕入先From.Text)
-                    .gPara基本(C_仕入先).lngTo = CLng(gFrmプリント範囲.txt仕入先To.Text)
+                    .gPara基本(7).blnWhereFlag = True        '設定あり
+                    .gPara基本(7).lngFrom = CLng(gFrmプリント範囲.txt仕入先From.Text)
+                    .gPara基本(7).lngTo = CLng(gFrmプリント範囲.txt仕入先To.Text)
                 End If
             End If
 
@@ -1958,9 +1949,9 @@ Public Class mFrmMT2203
                 If CLng(gFrmプリント範囲.txtメーカーFrom.Text) = 0 And CLng(gFrmプリント範囲.txtメーカーTo.Text) >= 999999999 Then
                     '設定なし（全メーカー）
                 Else
-                    .gPara基本(C_メーカー).blnWhereFlag = True          '設定あり
-                    .gPara基本(C_メーカー).lngFrom = CLng(gFrmプリント範囲.txtメーカーFrom.Text)
-                    .gPara基本(C_メーカー).lngTo = CLng(gFrmプリント範囲.txtメーカーTo.Text)
+                    .gPara基本(8).blnWhereFlag = True          '設定あり
+                    .gPara基本(8).lngFrom = CLng(gFrmプリント範囲.txtメーカーFrom.Text)
+                    .gPara基本(8).lngTo = CLng(gFrmプリント範囲.txtメーカーTo.Text)
                 End If
             End If
 
@@ -2191,8 +2182,8 @@ Public Class mFrmMT2203
 
                 '当月〜１２月前
                 For intI As Integer = 0 To 12
-                    ' intI + 15 (C_レジ as a number) continues the progress bar from 15 to 27.
-                    .CntFP.mcntFPintPbar(1) = intI + C_レジ
+                    ' intI + 15 continues the progress bar from 15 to 27.
+                    .CntFP.mcntFPintPbar(1) = intI + 15
                     .CntFP.cntsubFP_Disp(6)
 
                     With gFrm集計明細
@@ -2210,7 +2201,7 @@ Public Class mFrmMT2203
             If gintRituType = 2 Then
                 .CntFP.mcntFPintPbar(1) = 28
             Else
-                .CntFP.mcntFPintPbar(1) = C_レジ
+                .CntFP.mcntFPintPbar(1) = 15
             End If
 
             .CntFP.cntsubFP_Disp(6)
@@ -2243,13 +2234,13 @@ Public Class mFrmMT2203
             .CntFP.mcntFPstrMsg = ""
             .CntFP.cntsubFP_Disp(5)
 
-            ' Gate for every output. When it is zero, message 15 (C_レジ as a number) is shown,
+            ' Gate for every output. When it is zero, message 15 is shown,
             ' focus returns to the first input and progress resets.
             mdecRec_Cnt = gdtbMain.Rows.Count
             If mdecRec_Cnt = 0 Then
                 '※※メッセージ、月別推移表・・・"データが存在しません。
                 With gobjCommDB
-                    If .FncGET_MSG(C_レジ, C_レジ) = True Then MsgBox(.mstrMsg_1)                                                                                        'データが存在しませんメッセージ編集
+                    If .FncGET_MSG(15, 15) = True Then MsgBox(.mstrMsg_1)                                                                                        'データが存在しませんメッセージ編集
                 End With
                 If .txt店舗From.Enabled = True Then
                     .txt店舗From.Focus()
