@@ -234,22 +234,22 @@ Public Class mFrmMT2203
         ' settings file throws here during Load.
         gintIni会社 = CInt(gobjCommDB.Xml初期設定.Xml会社)
         gintIni店舗 = CInt(gobjCommDB.Xml初期設定.Xml店舗)
-        gstrIni名称 = CStr(gobjCommDB.Xml初期設定.Xml名称)
+        gstrIni名称 = gobjCommDB.Xml初期設定.Xml名称
         gintIni端末 = CInt(gobjCommDB.Xml初期設定.Xml端末)
-        gstrIni端末名称 = CStr(gobjCommDB.Xml初期設定.Xml端末名称)
+        gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = CLng(gobjCommDB.Xml初期設定.Xml担当者)
         gintInt複数起動 = CInt(gobjCommDB.Xml初期設定.Xml複数起動)
-        gstrIniオラクル = CStr(gobjCommDB.Xml初期設定.Xmlオラクル)
-        gstrIniCSV_READ_PATH = CStr(gobjCommDB.Xml初期設定.XmlCSV_READ_PATH)
-        gstrIniCSV_READ_PATHLast = CStr(gobjCommDB.Xml初期設定.XmlCSV_READ_PATHLast)
+        gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
+        gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
+        gstrIniCSV_READ_PATHLast = gobjCommDB.Xml初期設定.XmlCSV_READ_PATHLast
         gintIniCSV_READ_Last = CInt(gobjCommDB.Xml初期設定.XmlCSV_READ_Last)
-        gstrIniCSV_WRITE_PATH = CStr(gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATH)
-        gstrIniCSV_WRITE_PATHLast = CStr(gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATHLast)
+        gstrIniCSV_WRITE_PATH = gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATH
+        gstrIniCSV_WRITE_PATHLast = gobjCommDB.Xml初期設定.XmlCSV_WRITE_PATHLast
         gintIniCSV_WRITE_Last = CInt(gobjCommDB.Xml初期設定.XmlCSV_WRITE_Last)
-        gstrIniEXCEL_PATH = CStr(gobjCommDB.Xml初期設定.XmlEXCEL_PATH)
-        gstrIniPDF_PATH = CStr(gobjCommDB.Xml初期設定.XmlPDF_PATH)
-        gstrIniLOG_PATH = CStr(gobjCommDB.Xml初期設定.XmlLOG_PATH)
-        gstrIniLOG = CStr(gobjCommDB.Xml初期設定.XmlLOG)
+        gstrIniEXCEL_PATH = gobjCommDB.Xml初期設定.XmlEXCEL_PATH
+        gstrIniPDF_PATH = gobjCommDB.Xml初期設定.XmlPDF_PATH
+        gstrIniLOG_PATH = gobjCommDB.Xml初期設定.XmlLOG_PATH
+        gstrIniLOG = gobjCommDB.Xml初期設定.XmlLOG
         gintIni端末Level = CInt(gobjCommDB.Xml初期設定.Xml端末Level)
         gintIni担当Level = CInt(gobjCommDB.Xml初期設定.Xml担当Level)
         gintIniメンテMode = CInt(gobjCommDB.Xml初期設定.XmlメンテMode)
@@ -258,7 +258,7 @@ Public Class mFrmMT2203
         gintIniPrintNo = CInt(gobjCommDB.Xml初期設定.XmlPrintNo)
         gintIni検索 = CInt(gobjCommDB.Xml初期設定.Xml検索)
         gintIni処理店舗 = CInt(gobjCommDB.Xml初期設定.Xml処理店舗)
-        gstrIniプリンター = CStr(gobjCommDB.Xml初期設定.Xmlプリンター)
+        gstrIniプリンター = gobjCommDB.Xml初期設定.Xmlプリンター
         gintIni週開始曜日 = CInt(gobjCommDB.Xml初期設定.Xml週開始曜日)
         gintIniTotalPage = CInt(gobjCommDB.Xml初期設定.XmlTotalPage)
         mstrCommand = Command()                     'TEST
@@ -517,7 +517,6 @@ Public Class mFrmMT2203
 
         gobjCommDB.pfcCSV_Write_Main()                                                      'ＣＳＶファイル書き出し共通処理
 
-        Dim strFileName As String = gobjCommDB.mstrCSV_Write_File_Name                        'ファイル名
         Dim intStatus As Integer = gobjCommDB.mintCSV_Write_Status                       'ステータス
 
         If intStatus = 0 Then
@@ -2048,7 +2047,6 @@ Public Class mFrmMT2203
         gobjCommDB.mstrCSV_Write_Filter = "PDFファイル(*.pdf)|*.PDF"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
         gobjCommDB.pfcCSV_Write_Main()
-        Dim strFileName As String = gobjCommDB.mstrCSV_Write_File_Name                        'ファイル名
         Dim intStatus As Integer = gobjCommDB.mintCSV_Write_Status                       'ステータス
 
         If intStatus = 0 Then
