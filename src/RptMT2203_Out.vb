@@ -532,7 +532,7 @@ Public Class RptMT2203_Out
     ''' filled here, before any record is formatted. Every field name that FetchData assigns must be
     ''' added to Fields in this method first.
     ''' </summary>
-    Private Sub RptMT2153_Out_DataInitialize(sender As Object, e As EventArgs) Handles Me.DataInitialize
+    Private Sub RptMT2203_Out_DataInitialize(sender As Object, e As EventArgs) Handles Me.DataInitialize
 
         ' When gintIniTotalPage is 1, the page-number box and Label5 are hidden and Label6 is
         ' moved to the left edge position 9.66. txtTotalPage then runs its summary over the whole
@@ -677,9 +677,7 @@ Public Class RptMT2203_Out
     ''' Called once per record. Rows are consumed in the order they sit in gdtbMain, and nothing
     ''' here sorts them, so any store or class ordering must already be in the table.
     ''' </summary>
-    Private Sub RptMT2153_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
-        Dim j As Integer = gdtbMain.Columns.Count
-        Dim mitx_Value As Integer = 0 'Detail.置換時に使用
+    Private Sub RptMT2203_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
         ' mintI is the index of the next gdtbMain row to hand to the report. Once it passes the
         ' last row, EOF ends the data. Returning before any field is set means no blank trailing
         ' record is printed.
@@ -1219,7 +1217,6 @@ Public Class RptMT2203_Out
         Dim dtbTitle As New DataTable
         Dim dtbtitle_New As DataTable
         Dim dtbtitle_View As DataView
-        Dim dtbRow As DataRow
         Dim sort As String
         Dim intJ As Integer
         sort = " POSY "
@@ -1341,10 +1338,10 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt店舗From, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt店舗From.Text
 
                             If gintIni処理店舗 = 99999 Then
-                                dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt店舗To, System.Windows.Forms.TextBox).Text
+                                dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt店舗To.Text
                                 ' TOFLAG decides whether the To part is printed; it is copied only
                                 ' alongside the To text.
                                 dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
@@ -1374,8 +1371,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt年月From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt年月To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt年月From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt年月To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1386,12 +1383,12 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt日付From, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt日付From.Text
                             ' The date's To part and its TOFLAG are taken only while the date To
                             ' box is visible. Otherwise the row keeps the "" and 0 defaults and
                             ' prints as a single date.
-                            If CType(gFrmプリント範囲.txt日付To, System.Windows.Forms.TextBox).Visible = True Then
-                                dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt日付To, System.Windows.Forms.TextBox).Text
+                            If gFrmプリント範囲.txt日付To.Visible = True Then
+                                dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt日付To.Text
                                 dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             End If
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
@@ -1403,8 +1400,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt大分類From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt大分類To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt大分類From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt大分類To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1415,8 +1412,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt分類From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt分類To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt分類From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt分類To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1427,8 +1424,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt部門From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt部門To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt部門From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt部門To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1452,8 +1449,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt仕入先From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt仕入先To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt仕入先From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt仕入先To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1476,8 +1473,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txtメーカーFrom, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txtメーカーTo, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txtメーカーFrom.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txtメーカーTo.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1498,8 +1495,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt商品From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt商品To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt商品From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt商品To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1510,8 +1507,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt得意先From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt得意先To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt得意先From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt得意先To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1522,8 +1519,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt担当者From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt担当者To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt担当者From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt担当者To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1534,8 +1531,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txtクラスFrom, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txtクラスTo, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txtクラスFrom.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txtクラスTo.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1546,8 +1543,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt委託From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt委託To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt委託From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt委託To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1558,8 +1555,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txtレポートFrom, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txtレポートTo, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txtレポートFrom.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txtレポートTo.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1570,8 +1567,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txtレジFrom, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txtレジTo, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txtレジFrom.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txtレジTo.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1582,8 +1579,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt品番From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt品番To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt品番From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt品番To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1594,8 +1591,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txtカラーFrom, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txtカラーTo, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txtカラーFrom.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txtカラーTo.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1606,8 +1603,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txtサイズFrom, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txtサイズTo, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txtサイズFrom.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txtサイズTo.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1618,8 +1615,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt季節From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt季節To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt季節From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt季節To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1640,8 +1637,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt年月日From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt年月日To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt年月日From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt年月日To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1652,8 +1649,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt年月日２From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt年月日２To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt年月日２From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt年月日２To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1664,8 +1661,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt年月日３From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt年月日３To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt年月日３From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt年月日３To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
@@ -1676,8 +1673,8 @@ Public Class RptMT2203_Out
                             dtbRow_HeadEnd = dtbTitle.NewRow
                             dtbRow_HeadEnd("POSY") = .gudt項目Data(No).mintPosY
                             dtbRow_HeadEnd("NAME") = Replace(.gudt項目Data(No).mstrName, "*", "")
-                            dtbRow_HeadEnd("FROM") = CType(gFrmプリント範囲.txt年月日４From, System.Windows.Forms.TextBox).Text
-                            dtbRow_HeadEnd("TO") = CType(gFrmプリント範囲.txt年月日４To, System.Windows.Forms.TextBox).Text
+                            dtbRow_HeadEnd("FROM") = gFrmプリント範囲.txt年月日４From.Text
+                            dtbRow_HeadEnd("TO") = gFrmプリント範囲.txt年月日４To.Text
                             dtbRow_HeadEnd("TOFLAG") = .gudt項目Data(No).mintToTxtFlag
                             dtbTitle.Rows.Add(dtbRow_HeadEnd)
                         End If
